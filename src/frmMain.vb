@@ -517,6 +517,8 @@ Public Class frmMain
 
         ' Reset Changes passes False, so reloading settings does not move the window.
         If geometry Then
+            ' Mono centres a CenterScreen form after Load, which would undo a saved position.
+            If Not regkey.GetValue("Geometry.Left") Is Nothing Then Me.StartPosition = FormStartPosition.Manual
             Me.Left = CInt(regkey.GetValue("Geometry.Left", Me.Left))
             Me.Top = CInt(regkey.GetValue("Geometry.Top", Me.Top))
         End If

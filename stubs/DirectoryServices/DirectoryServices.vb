@@ -96,9 +96,10 @@ Public Class DirectoryEntry
         End Get
     End Property
 
+    ''' <summary>Above the topmost DN stands the provider itself, "LDAP:", which has no DN.</summary>
     Public ReadOnly Property Parent() As DirectoryEntry
         Get
-            Return New DirectoryEntry("LDAP://" & If(RdnEnd() < 0, "", DN.Substring(RdnEnd() + 1)))
+            Return New DirectoryEntry(If(RdnEnd() < 0, "LDAP:", "LDAP://" & DN.Substring(RdnEnd() + 1)))
         End Get
     End Property
 
