@@ -1,5 +1,3 @@
-Imports System.Diagnostics
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>Drives the program's real windows as a user does, and reads what it leaves behind.</summary>

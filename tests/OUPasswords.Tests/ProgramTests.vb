@@ -1,5 +1,3 @@
-Imports System.Diagnostics
-
 ''' <summary>The program's own executable, started and worked as a user does.</summary>
 Public Class ProgramTests
 
