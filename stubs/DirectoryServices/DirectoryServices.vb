@@ -77,11 +77,12 @@ Public Class DirectoryEntry
 
     ''' <summary>Where the first unescaped comma of the DN stands, or -1.</summary>
     Private Function RdnEnd() As Integer
+        Dim dn As String = Me.DN
         Dim i As Integer = 0
-        While i < DN.Length
-            If DN(i) = "\"c Then
+        While i < dn.Length
+            If dn(i) = "\"c Then
                 i += 1
-            ElseIf DN(i) = ","c Then
+            ElseIf dn(i) = ","c Then
                 Return i
             End If
             i += 1

@@ -4,7 +4,6 @@
 Public Module Harness
 
     Public Const KeyPath As String = "Software\Cybetor's Place\OU Passwords"
-    Public Const Domain As String = "LDAP://DC=example,DC=com"
 
     ''' <summary>The main window as the program opens it, on no saved settings unless keep.</summary>
     Public Function OpenMain(Optional ByVal keep As Boolean = False) As frmMain
