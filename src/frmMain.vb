@@ -115,6 +115,7 @@ Public Class frmMain
         Dim SecondText() As Byte = {}
         Dim ExpText() As Byte = {}
         If showmsg Then Cursor.Current = Cursors.WaitCursor
+        Dim evLog As New EventLog("Application", ".", System.Windows.Forms.Application.ProductName)
         Try
 
             Dim ou As String
@@ -141,7 +142,6 @@ Public Class frmMain
             Dim NotificationsSent As Integer = 0
             Dim CurrentUser As Integer
 
-            Dim evLog As New EventLog("Application", ".", System.Windows.Forms.Application.ProductName)
             If Not showmsg Then evLog.WriteEntry("Execution run started.", EventLogEntryType.Information)
             Dim regkey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Cybetor's Place\OU Passwords", False)
             If regkey Is Nothing Then regkey = Registry.LocalMachine.CreateSubKey("Software\Cybetor's Place\OU Passwords", RegistryKeyPermissionCheck.ReadWriteSubTree)
@@ -320,7 +320,7 @@ Public Class frmMain
                                 ' Type 2 is the HTML choice on the form and type 1 is plain text.
                                 Body.IsBodyHtml = IIf(CurrentUser = 2, True, False)
                                 Body.Priority = System.Net.Mail.MailPriority.High
-                                Body.BodyEncoding = System.Text.UTF8Encoding.Default
+                                Body.BodyEncoding = System.Text.UTF8Encoding.UTF8
                                 smtp.Send(Body)
 
                                 NotificationsSent = NotificationsSent + 1
@@ -354,7 +354,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            If showmsg Then MsgBox("Internal error occurred during processing:" & vbCrLf & ex.Message, MsgBoxStyle.Critical, Application.ProductName)
+            If showmsg Then MsgBox("Internal error occurred during processing:" & vbCrLf & ex.Message, MsgBoxStyle.Critical, Application.ProductName) Else evLog.WriteEntry("Internal error occurred during processing: " & ex.Message, EventLogEntryType.Error)
         End Try
 
         If showmsg Then Cursor.Current = Cursors.Default
@@ -547,17 +547,18 @@ Public Class frmMain
 
         ous = ValidateInput(Validate)
         If ous Is Nothing Then
+            regkey.Close()
             Return False
         Else
             ' The OU list is stored as a multi-string value and read back as a String array.
             regkey.SetValue("OUs", ous.ToArray(GetType(String)))
         End If
 
-        regkey.SetValue("Notify.First.Days", Integer.Parse(txtFirstDays.Text))
+        If Integer.TryParse(txtFirstDays.Text, notifuser) Then regkey.SetValue("Notify.First.Days", notifuser)
         notifuser = IIf(rbFirstDisable.Checked, 0, IIf(rbFirstText.Checked, 1, 2))
         regkey.SetValue("Notify.First.Type", notifuser)
 
-        regkey.SetValue("Notify.Second.Days", Integer.Parse(txtSecondDays.Text))
+        If Integer.TryParse(txtSecondDays.Text, notifadmin) Then regkey.SetValue("Notify.Second.Days", notifadmin)
         notifadmin = IIf(rbSecondDisable.Checked, 0, IIf(rbSecondText.Checked, 1, 2))
         regkey.SetValue("Notify.Second.Type", notifadmin)
         notifuser = IIf(rbExpDisable.Checked, 0, IIf(rbExpText.Checked, 1, 2))
@@ -587,6 +588,7 @@ Public Class frmMain
 
         Dim ous As New ArrayList
         Dim ouselected As Integer = 0
+        Dim firstdays, seconddays As Integer
 
         If tvAD.Nodes.Count > 0 Then
             ' A ticked root saves only the root path, since the subtree search in Run already
@@ -624,8 +626,8 @@ Public Class frmMain
         End If
 
         ' The first notice must come more days before expiry than the second, for example 3 and 1.
-        ' Equal values are rejected.
-        If Integer.Parse(txtFirstDays.Text) <= Integer.Parse(txtSecondDays.Text) Then
+        ' Equal values are rejected. A disabled notice's box may hold no number, and is not compared.
+        If Integer.TryParse(txtFirstDays.Text, firstdays) AndAlso Integer.TryParse(txtSecondDays.Text, seconddays) AndAlso firstdays <= seconddays Then
             MsgBox("First notification must be before the second notification.", MsgBoxStyle.Critical, Application.ProductName)
             Return Nothing
         End If
@@ -715,6 +717,7 @@ Public Class frmMain
     Private Function EnsureVisible(ByVal ou As DirectoryEntry) As TreeNode
         Dim pnode, node As TreeNode
 
+        If ou.Path = AdRoot.Path Then Return tvAD.Nodes.Item(0)
         If ou.Parent.Path = AdRoot.Path Then pnode = tvAD.Nodes.Item(0) Else pnode = EnsureVisible(ou.Parent)
         If pnode Is Nothing Then Return Nothing
         pnode.Expand()
@@ -792,6 +795,11 @@ Public Class frmMain
                 ' CreateTask fails when a task of this name already exists. In that case the
                 ' existing task is opened instead, and its properties are shown either way.
                 mytask = schedsvc.OpenTask(System.IO.Path.GetFileNameWithoutExtension(Application.ExecutablePath))
+                ' Nothing is open when the task could not be made for another reason: that error is shown.
+                If mytask Is Nothing Then
+                    schedsvc.Dispose()
+                    Throw
+                End If
             End Try
             mytask.DisplayPropertySheet()
             schedsvc.Dispose()

@@ -77,6 +77,17 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub ATickedDomainRootComesBackTickedOnStart()
+        Using main As frmMain = OpenMain()
+            FillValid(main, False, "example")
+            Assert.Empty(Answering(Sub() Find(Of Button)(main, "btnSave").PerformClick()))
+        End Using
+        Using main As frmMain = OpenMain(keep:=True)
+            Assert.True(Node(main, "example").Checked)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TemplateButtonEditsTheTextOnOKAndKeepsItOnCancel()
         Using main As frmMain = OpenMain()
             Dim button As Button = Find(Of Button)(main, "btnSecondText")

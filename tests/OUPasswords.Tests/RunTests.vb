@@ -91,6 +91,11 @@ Public Class RunTests
             Find(Of CheckBox)(main, "chkNotifyAdmin").Checked = True
             Assert.Empty(save())
             Assert.Equal({"LDAP://OU=Company,DC=example,DC=com"}, Registry.LocalMachine.OpenSubKey(KeyPath).GetValue("OUs"))
+            ' The days of a disabled notice are not asked for, so an empty box does not stop the save.
+            Find(Of RadioButton)(main, "rbFirstDisable").Checked = True
+            Find(Of TextBox)(main, "txtFirstDays").Text = ""
+            Assert.Empty(save())
+            Assert.Equal(0, Registry.LocalMachine.OpenSubKey(KeyPath).GetValue("Notify.First.Type"))
         End Using
     End Sub
 
