@@ -119,38 +119,37 @@ Public Class frmMain
         Try
 
             Dim ou As String
-            Dim NotifyUserDays As Integer
-            Dim NotifyUserType As Integer
-            Dim NotifyAdminDays As Integer
-            Dim NotifyAdminType As Integer
+            Dim NotifyFirstDays As Integer
+            Dim NotifyFirstType As Integer
+            Dim NotifySecondDays As Integer
+            Dim NotifySecondType As Integer
             Dim NotifyExpType As Integer
             Dim ExpDays As Long
             Dim NotifyUser As Boolean
             Dim NotifyAdmin As Boolean
             Dim AdminEmail As String
-            Dim UserEmail As String
+            Dim UserName As String
             Dim FirstNotifyMsg As String
             Dim SecondNotifyMsg As String
             Dim ExpNotifyMsg As String
-            Dim ExpiredNotifyMsg As String
-            Dim UserName As DateTime
+            Dim NotifyMsg As String
+            Dim PasswordLastSet As DateTime
             Dim Subject As String
             Dim Result As SearchResultCollection
             Dim ExpirationDaysAgo As DateTime
-            Dim ExpirationDay As DateTime
-            Dim UserFirstLine As DateTime
+            Dim SecondNoticeDay As DateTime
             Dim NotificationsSent As Integer = 0
-            Dim CurrentUser As Integer
+            Dim NotifyType As Integer
 
             If Not showmsg Then evLog.WriteEntry("Execution run started.", EventLogEntryType.Information)
             Dim regkey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Cybetor's Place\OU Passwords", False)
             If regkey Is Nothing Then regkey = Registry.LocalMachine.CreateSubKey("Software\Cybetor's Place\OU Passwords", RegistryKeyPermissionCheck.ReadWriteSubTree)
 
             'Load all settings
-            NotifyUserDays = regkey.GetValue("Notify.First.Days", 3)
-            NotifyUserType = regkey.GetValue("Notify.First.Type", 0)
-            NotifyAdminDays = regkey.GetValue("Notify.Second.Days", 1)
-            NotifyAdminType = regkey.GetValue("Notify.Second.Type", 0)
+            NotifyFirstDays = regkey.GetValue("Notify.First.Days", 3)
+            NotifyFirstType = regkey.GetValue("Notify.First.Type", 0)
+            NotifySecondDays = regkey.GetValue("Notify.Second.Days", 1)
+            NotifySecondType = regkey.GetValue("Notify.Second.Type", 0)
             NotifyExpType = regkey.GetValue("Notify.Exp.Type", 0)
             ' The defaults apply when the key was just created or a value is missing.
             NotifyUser = CBool(regkey.GetValue("Email.User", True))
@@ -184,10 +183,9 @@ Public Class frmMain
             ExpDays = GetExpiryDays()
             ' A password set on or before ExpirationDaysAgo has already expired.
             ExpirationDaysAgo = DateTime.Now.AddDays(-ExpDays)
-            UserFirstLine = ExpirationDaysAgo.AddDays(NotifyUserDays)
-            ' With ExpDays 42 and NotifyAdminDays 1, ExpirationDay is now minus 41 days. Passwords
+            ' With ExpDays 42 and NotifySecondDays 1, SecondNoticeDay is now minus 41 days. Passwords
             ' set at or before it and not yet expired get the second notice.
-            ExpirationDay = ExpirationDaysAgo.AddDays(NotifyAdminDays)
+            SecondNoticeDay = ExpirationDaysAgo.AddDays(NotifySecondDays)
 
             Dim smtp As System.Net.Mail.SmtpClient
             Try
@@ -234,7 +232,7 @@ Public Class frmMain
                         'after the condition checked, for example, account re-enabled, the value becomes
                         'currect.
 
-                        Dim expiredat As DateTime = DateTime.Now.AddDays(-ExpDays + NotifyUserDays)
+                        Dim expiredat As DateTime = DateTime.Now.AddDays(-ExpDays + NotifyFirstDays)
                         ' FILETIME counts 100-ns ticks from 1601-01-01, and 116444736000000000 is
                         ' the tick count from 1601 to 1970. So expiredat at 1970-01-01 00:00 gives
                         ' exactly that offset, and each further day adds 864,000,000,000.
@@ -281,47 +279,47 @@ Public Class frmMain
                                     Throw New Exception("Email address not available.")
                                 End If
 
-                                UserName = DateTime.FromFileTime(CLng(searchResult.Properties("pwdLastSet").Item(0)))
-                                UserEmail = CStr(searchResult.Properties("name").Item(0))
-                                Dim UserEmailAddr As String = CStr(searchResult.Properties("mail").Item(0))
+                                PasswordLastSet = DateTime.FromFileTime(CLng(searchResult.Properties("pwdLastSet").Item(0)))
+                                UserName = CStr(searchResult.Properties("name").Item(0))
+                                Dim UserEmail As String = CStr(searchResult.Properties("mail").Item(0))
                                 ' This is the date shown as {2}: the last password change plus the
                                 ' domain maximum age.
-                                Dim ExpiryDate As DateTime = UserName.AddDays(ExpDays)
+                                Dim ExpiryDate As DateTime = PasswordLastSet.AddDays(ExpDays)
 
                                 ' The buckets are tested from the oldest threshold down, so each
                                 ' user gets exactly one message. Expired comes first, then the
                                 ' second notice, and everything else the search found gets the
                                 ' first notice.
-                                If UserName <= ExpirationDaysAgo Then
+                                If PasswordLastSet <= ExpirationDaysAgo Then
                                     ' Templates take {0} as the name, {1} as days left and {2} as
                                     ' the expiry date. The expired message always gets 0 for {1}.
-                                    ExpiredNotifyMsg = String.Format(ExpNotifyMsg, UserEmail, 0, ExpiryDate)
-                                    CurrentUser = NotifyExpType
-                                ElseIf UserName <= ExpirationDay Then
-                                    ExpiredNotifyMsg = String.Format(SecondNotifyMsg, UserEmail, NotifyAdminDays, ExpiryDate)
-                                    CurrentUser = NotifyAdminType
+                                    NotifyMsg = String.Format(ExpNotifyMsg, UserName, 0, ExpiryDate)
+                                    NotifyType = NotifyExpType
+                                ElseIf PasswordLastSet <= SecondNoticeDay Then
+                                    NotifyMsg = String.Format(SecondNotifyMsg, UserName, NotifySecondDays, ExpiryDate)
+                                    NotifyType = NotifySecondType
                                 Else
-                                    ExpiredNotifyMsg = String.Format(FirstNotifyMsg, UserEmail, NotifyUserDays, ExpiryDate)
-                                    CurrentUser = NotifyUserType
+                                    NotifyMsg = String.Format(FirstNotifyMsg, UserName, NotifyFirstDays, ExpiryDate)
+                                    NotifyType = NotifyFirstType
                                 End If
 
                                 ' A type of 0 means this notification is disabled, so no mail is
                                 ' built and nothing is counted.
-                                If CurrentUser = 0 Then Continue For
-                                Dim Body As New System.Net.Mail.MailMessage()
-                                Body.From = New System.Net.Mail.MailAddress(AdminEmail)
+                                If NotifyType = 0 Then Continue For
+                                Dim Mail As New System.Net.Mail.MailMessage()
+                                Mail.From = New System.Net.Mail.MailAddress(AdminEmail)
                                 ' For settings saved through the form, ValidateInput requires at
                                 ' least one of these two flags, so the recipient list is not
                                 ' empty.
-                                If NotifyUser Then Body.To.Add(New System.Net.Mail.MailAddress(UserEmailAddr))
-                                If NotifyAdmin Then Body.To.Add(New System.Net.Mail.MailAddress(AdminEmail))
-                                Body.Subject = Subject
-                                Body.Body = ExpiredNotifyMsg
+                                If NotifyUser Then Mail.To.Add(New System.Net.Mail.MailAddress(UserEmail))
+                                If NotifyAdmin Then Mail.To.Add(New System.Net.Mail.MailAddress(AdminEmail))
+                                Mail.Subject = Subject
+                                Mail.Body = NotifyMsg
                                 ' Type 2 is the HTML choice on the form and type 1 is plain text.
-                                Body.IsBodyHtml = IIf(CurrentUser = 2, True, False)
-                                Body.Priority = System.Net.Mail.MailPriority.High
-                                Body.BodyEncoding = System.Text.UTF8Encoding.UTF8
-                                smtp.Send(Body)
+                                Mail.IsBodyHtml = NotifyType = 2
+                                Mail.Priority = System.Net.Mail.MailPriority.High
+                                Mail.BodyEncoding = System.Text.UTF8Encoding.UTF8
+                                smtp.Send(Mail)
 
                                 NotificationsSent = NotificationsSent + 1
 
