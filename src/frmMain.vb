@@ -3,8 +3,6 @@ Imports Microsoft.Win32
 
 Public Class frmMain
 
-    Dim OUs As ArrayList
-    Dim AdRootDSE As DirectoryEntry
     Dim AdRoot As DirectoryEntry
     ''' <summary>
     ''' This blocks the upward pass in tvAD_AfterCheck from re-triggering itself when it sets
@@ -362,17 +360,14 @@ Public Class frmMain
 
     Public Shared Function GetExpiryDays() As ULong
 
-        Dim PropertiesToLoad(1) As String
         Dim path As String
-        Dim e As Exception
         Dim ExpiryDays As ULong
 
         Try
-            Dim AdRootDSE1 As New DirectoryEntry("LDAP://rootDSE")
-            path = "LDAP://" & AdRootDSE1.Properties("defaultNamingContext").Value
+            Dim RootDSE As New DirectoryEntry("LDAP://rootDSE")
+            path = "LDAP://" & RootDSE.Properties("defaultNamingContext").Value
             Dim entry As New DirectoryEntry(path)
             If DirectoryEntry.Exists(entry.Path) Then
-                PropertiesToLoad(1) = "maxPwdAge"
                 Dim Search As New DirectorySearcher(entry)
                 Search.Filter = "(maxPwdAge=*)"
                 Search.SearchScope = SearchScope.Base
@@ -390,10 +385,9 @@ Public Class frmMain
                 End If
             End If
         Catch ex As Exception
-            e = ex
         End Try
         ' This fixed value is used whenever the domain root or maxPwdAge cannot be read. The
-        ' caught exception is kept in e but never reported.
+        ' caught exception is not reported.
         Return 46
 
     End Function
@@ -531,8 +525,8 @@ Public Class frmMain
     ''' rejected. Closing the form saves only the position.
     ''' </summary>
     Private Function SaveSettings(ByVal geometryonly As Boolean) As Boolean
-        Dim notifuser, notifadmin As Integer
-        Dim ous As New ArrayList
+        Dim firstdays, seconddays As Integer
+        Dim ous As ArrayList
         Dim regkey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Cybetor's Place\OU Passwords", True)
 
         If regkey Is Nothing Then regkey = Registry.LocalMachine.CreateSubKey("Software\Cybetor's Place\OU Passwords", RegistryKeyPermissionCheck.ReadWriteSubTree)
@@ -552,19 +546,15 @@ Public Class frmMain
             regkey.SetValue("OUs", ous.ToArray(GetType(String)))
         End If
 
-        If Integer.TryParse(txtFirstDays.Text, notifuser) Then regkey.SetValue("Notify.First.Days", notifuser)
-        notifuser = IIf(rbFirstDisable.Checked, 0, IIf(rbFirstText.Checked, 1, 2))
-        regkey.SetValue("Notify.First.Type", notifuser)
+        If Integer.TryParse(txtFirstDays.Text, firstdays) Then regkey.SetValue("Notify.First.Days", firstdays)
+        regkey.SetValue("Notify.First.Type", IIf(rbFirstDisable.Checked, 0, IIf(rbFirstText.Checked, 1, 2)))
 
-        If Integer.TryParse(txtSecondDays.Text, notifadmin) Then regkey.SetValue("Notify.Second.Days", notifadmin)
-        notifadmin = IIf(rbSecondDisable.Checked, 0, IIf(rbSecondText.Checked, 1, 2))
-        regkey.SetValue("Notify.Second.Type", notifadmin)
-        notifuser = IIf(rbExpDisable.Checked, 0, IIf(rbExpText.Checked, 1, 2))
-        regkey.SetValue("Notify.Exp.Type", notifuser)
+        If Integer.TryParse(txtSecondDays.Text, seconddays) Then regkey.SetValue("Notify.Second.Days", seconddays)
+        regkey.SetValue("Notify.Second.Type", IIf(rbSecondDisable.Checked, 0, IIf(rbSecondText.Checked, 1, 2)))
+        regkey.SetValue("Notify.Exp.Type", IIf(rbExpDisable.Checked, 0, IIf(rbExpText.Checked, 1, 2)))
 
         regkey.SetValue("SMTP.Server", Trim(txtSMTPServer.Text))
-        notifuser = Integer.Parse(txtSMTPPort.Text)
-        regkey.SetValue("SMTP.Port", notifuser)
+        regkey.SetValue("SMTP.Port", Integer.Parse(txtSMTPPort.Text))
 
         ' Booleans are stored as the text True or False, and CBool parses them back on load.
         regkey.SetValue("Email.User", chkNotifyUser.Checked)
@@ -688,7 +678,6 @@ Public Class frmMain
     Private Sub SelectOUs(ByVal ous As Array)
         Dim ou As String
         Dim de As DirectoryEntry
-        Dim e As Exception
 
         If tvAD.Nodes.Count = 0 Then Exit Sub
 
@@ -701,7 +690,6 @@ Public Class frmMain
                     EnsureVisible(de).Checked = True
                 End If
             Catch ex As Exception
-                e = ex
             End Try
         Next
 
@@ -807,8 +795,7 @@ Public Class frmMain
     End Sub
 
     Private Sub mnuFileViewScheduler_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileViewScheduler.Click
-        Dim myftask As System.Diagnostics.Process =
-            System.Diagnostics.Process.Start("explorer.exe", "::{20D04FE0-3AEA-1069-A2D8-08002B30309D}\::{21EC2020-3AEA-1069-A2DD-08002B30309D}\::{D6277990-4C6A-11CF-8D87-00AA0060F5BF}")
+        System.Diagnostics.Process.Start("explorer.exe", "::{20D04FE0-3AEA-1069-A2D8-08002B30309D}\::{21EC2020-3AEA-1069-A2DD-08002B30309D}\::{D6277990-4C6A-11CF-8D87-00AA0060F5BF}")
     End Sub
 
     Private Sub btnFirstText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFirstText.Click
