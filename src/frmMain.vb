@@ -8,7 +8,7 @@ Public Class frmMain
     ''' This blocks the upward pass in tvAD_AfterCheck from re-triggering itself when it sets
     ''' ancestors' Checked.
     ''' </summary>
-    Dim flag As Boolean
+    Dim updatingParents As Boolean
     Dim NotifyFirstText As String
     Dim NotifySecondText As String
     Dim NotifyExpText As String
@@ -393,21 +393,21 @@ Public Class frmMain
     End Function
 
     ''' <summary>
-    ''' Setting a child's Checked raises this handler again while flag is still False, so ticking or
-    ''' unticking cascades through the whole loaded subtree.
+    ''' Setting a child's Checked raises this handler again while updatingParents is still False,
+    ''' so ticking or unticking cascades through the whole loaded subtree.
     ''' </summary>
     Private Sub tvAD_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvAD.AfterCheck
         Dim node As TreeNode = e.Node, child As TreeNode
         Dim newparentstate As Boolean, nodeschecked As Boolean
-        If Not flag Then
+        If Not updatingParents Then
             newparentstate = node.Checked
             For Each child In node.Nodes
                 ' Placeholder children have empty text and are left alone.
                 If child.Text <> "" Then child.Checked = newparentstate
             Next
         End If
-        If flag Then Exit Sub
-        flag = True
+        If updatingParents Then Exit Sub
+        updatingParents = True
         ' Unticking a node unticks every ancestor, because a parent is ticked only if all its
         ' children are.
         If Not newparentstate Then
@@ -425,12 +425,12 @@ Public Class frmMain
                         Exit For
                     End If
                 Next
-                ' Only the direct parent is ticked here. Its own handler exits early while flag is
-                ' True, so this does not climb further.
+                ' Only the direct parent is ticked here. Its own handler exits early while
+                ' updatingParents is True, so this does not climb further.
                 If nodeschecked Then node.Parent.Checked = True
             End If
         End If
-        flag = False
+        updatingParents = False
     End Sub
 
     Private Sub LoadSettings(ByVal geometry As Boolean)
